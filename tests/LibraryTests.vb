@@ -1,7 +1,7 @@
 Imports System.IO
 
 Public Class LibraryTests
-    Private Shared Function Clip(dir As String, name As String, size As Integer) As String
+    Friend Shared Function Clip(dir As String, name As String, size As Integer) As String
         Dim bytes(size - 1) As Byte
         Call New Random(size).NextBytes(bytes)
         File.WriteAllBytes(Path.Combine(dir, name), bytes)

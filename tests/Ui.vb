@@ -60,6 +60,14 @@ Public Class Ui
                                       If port Is Nothing Then ports.Items.Clear() Else ports.SelectedItem = port
                                       Click(d, "Done")
                                   End Sub)
+        ' What the program holds is new at each start.
+        Array.Clear(Toc, 0, Toc.Length)
+        Array.Clear(ShowBuffer, 0, ShowBuffer.Length)
+        ShowCount = 0
+        AmbientMode = False
+        AudioClipCount = 0
+        AudioPackageSize = 0
+        ProjectName = ""
         Dim main As New FrmInterface
         main.Show()
         Return main

@@ -1,0 +1,58 @@
+Imports System.IO
+
+Public Class ControllerTests
+    <Fact>
+    Public Sub IdentifiesTheControllerAtStart()
+        Using controller As New StandIn("E3+")
+            Dim main = Ui.Start(StandIn.Port)
+            Ui.WaitFor(Function() Ui.Status(main, 3) = "Model: E3+")
+            Assert.Equal("Firmware Version: 1.0", Ui.Status(main, 2))
+            Assert.Equal("Send Clips to E3+", Ui.Button(main, "BtnWriteLibrary").Text)
+            Assert.Equal("Available Firmware Version 1.13", main.Controls.Find("lblFwVersion", True)(0).Text)
+            main.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SendClipsToTheController()
+        Dim dir = Ui.NewFolder()
+        Using controller As New StandIn("V8")
+            Dim main = Ui.Start(StandIn.Port)
+            Ui.WaitFor(Function() Ui.Status(main, 3) = "Model: V8")
+            Dim clips = {LibraryTests.Clip(dir, "a.wav", 3000), LibraryTests.Clip(dir, "b.mp3", 7000)}
+            Ui.PickFiles("Please Select Files", clips)
+            Ui.Press(main, "BtnAddClip")
+            Ui.Press(main, "BtnWriteLibrary")
+            Assert.Equal("Audio Library Transmission Complete", Ui.Status(main, 1))
+            Assert.Equal(File.ReadAllBytes(clips(0)), controller.Memory("CLIP001.BIN"))
+            Assert.Equal(File.ReadAllBytes(clips(1)), controller.Memory("CLIP002.BIN"))
+            main.Close()
+        End Using
+    End Sub
+End Class
+Public Class FirmwareTests
+    <Fact>
+    Public Sub UpdateFirmwareSendsEveryRecordAndResets()
+        Using controller As New StandIn("V8")
+            Dim main = Ui.Start(StandIn.Port)
+            Ui.WaitFor(Function() Ui.Status(main, 3) = "Model: V8")
+            ' "Full Size SD card?", then "Reset V8 and apply Firmware update?"
+            Ui.Answer("WindowsApplication1", Sub(d) Ui.Click(d, "Yes"))
+            Ui.Answer("WindowsApplication1", Sub(d) Ui.Click(d, "Yes"))
+            Ui.Press(main, "BtnFirmware")
+            Assert.Equal(Text.Encoding.ASCII.GetString(WindowsApplication1.My.Resources.E8_1_7fw), Text.Encoding.ASCII.GetString(controller.Memory("FIRMWARE.HEX")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UpdateQrCodeSendsThePicture()
+        Using controller As New StandIn("E3+")
+            Dim main = Ui.Start(StandIn.Port)
+            Ui.WaitFor(Function() Ui.Status(main, 3) = "Model: E3+")
+            Ui.Press(main, "BtnQRcode")
+            Assert.Equal("QR Code Transmission Complete", Ui.Status(main, 1))
+            Assert.Equal(FrmInterface.ConvertToByteArray(QRimage), controller.Memory("QR.BIN"))
+            main.Close()
+        End Using
+    End Sub
+End Class
