@@ -282,7 +282,7 @@ L0:
             Array.Copy(serialrxtext, 0, _toCbuffer, _rxCount, serialrxtext.Length)
         End If
         ' _rxCount holds the length of the latest chunk, not a running total.
-        _rxCount = Len(serialrxtext)
+        _rxCount = serialrxtext.Length
 
         ' The entries are decoded from this chunk alone, so the whole table must arrive in one
         ' event. BtnReadShows_Click sets the threshold to ShowReadDataCount for that reason.
@@ -1262,9 +1262,9 @@ L0:
 
     Public Sub Open_cfg()
         On Error GoTo L0
-        ' Windows file names ignore case, so "000.cfg" matches the "000.CFG" written by Save_Toc.
+        ' The name is the "000.CFG" written by Save_Toc, in its case, as file names on Mono keep case.
         ' The file needs at least 303 bytes for the names read below.
-        Dim filename As String = ProjectDir & "\000.cfg"
+        Dim filename As String = ProjectDir & "\000.CFG"
         If Len(filename) Then
             If File.Exists(filename) Then
                 _toCbuffer = File.ReadAllBytes(filename)
@@ -1405,7 +1405,7 @@ L0:
 
     Public Sub Open_V8_Show()
         On Error GoTo L0
-        Dim filename As String = ProjectDir & "\" & Format(CurrentShow, "000") & ".V8s"
+        Dim filename As String = ProjectDir & "\" & Format(CurrentShow, "000") & ".V8S"
         If Len(filename) = 0 Then Exit Sub
         If File.Exists(filename) Then
             ReDim ShowBuffer(CurrentShow)(Toc(CurrentShow).ShowLength)
@@ -1484,6 +1484,7 @@ L0:
             dataByte(3) = RefNum
             SerialPort1.Write(dataByte, 0, 4)
 
+            If AmbientMode = True Then CurrentShow = 0 Else CurrentShow = 1
             _byteCount = 0
             _currentShowLength = Toc(CurrentShow).ShowLength
             StateEngine.State = States.SendNextShow
@@ -1650,7 +1651,7 @@ L0:
 
     Private Function GetFwVersion() As String
         Select Case CurrentController.Name
-            Case "4M"
+            Case "MP3-WS"
                 Return My.Resources.FwVer_FourM
             Case "4+"
                 Return My.Resources.FwVer_FourPlay
@@ -1676,7 +1677,7 @@ L0:
         Dim hexchars As String = Nothing
 
         Select Case CurrentController.Name
-            Case "4M"
+            Case "MP3-WS"
                 HexFileData = My.Resources._4play1_4FW
             Case "4+"
                 HexFileData = My.Resources._4playPlus1_12_FW

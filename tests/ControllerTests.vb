@@ -55,4 +55,17 @@ Public Class FirmwareTests
             main.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub Mp3WsShowsItsSerialNumberAndTakesItsFirmware()
+        Using controller As New StandIn("4M", "SN123456")
+            Dim main = Ui.Start(StandIn.Port)
+            Ui.WaitFor(Function() Ui.Status(main, 4) = "Serial Number: SN123456")
+            Assert.Equal("Model: MP3-WS", Ui.Status(main, 3))
+            Assert.Equal("Available Firmware Version 1.4", main.Controls.Find("lblFwVersion", True)(0).Text)
+            Ui.Answer("WindowsApplication1", Sub(d) Ui.Click(d, "Yes"))
+            Ui.Press(main, "BtnFirmware")
+            Assert.Equal(WindowsApplication1.My.Resources._4play1_4FW, controller.Memory("FIRMWARE.HEX"))
+        End Using
+    End Sub
 End Class

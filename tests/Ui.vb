@@ -27,14 +27,24 @@ Public Class Ui
             End Try
             _known.RemoveWhere(Function(f) f.IsDisposed)
             For Each f In _known
-                If Not f.Visible Then _answered.Remove(f)
                 If Not f.Visible OrElse _answered.Contains(f) Then Continue For
                 Dim i = Answers.FindIndex(Function(a) a.Key = f.Text)
                 If i < 0 Then Continue For
                 Dim act = Answers(i).Value
                 Answers.RemoveAt(i)
                 _answered.Add(f)
-                f.BeginInvoke(New MethodInvoker(Sub() act(f)))
+                Dim dialog = f
+                Dim hidden As EventHandler = Nothing
+                hidden = Sub()
+                             SyncLock Answers
+                                 _answered.Remove(dialog)
+                             End SyncLock
+                             RemoveHandler dialog.VisibleChanged, hidden
+                         End Sub
+                f.BeginInvoke(New MethodInvoker(Sub()
+                                                    AddHandler dialog.VisibleChanged, hidden
+                                                    act(dialog)
+                                                End Sub))
             Next
         End SyncLock
     End Sub
