@@ -4,8 +4,7 @@ Public Class ControllerTests
     <Fact>
     Public Sub IdentifiesTheControllerAtStart()
         Using controller As New StandIn("E3+")
-            Dim main = Ui.Start(StandIn.Port)
-            Ui.WaitFor(Function() Ui.Status(main, 3) = "Model: E3+")
+            Dim main = controller.Start("E3+")
             Assert.Equal("Firmware Version: 1.0", Ui.Status(main, 2))
             Assert.Equal("Send Clips to E3+", Ui.Button(main, "BtnWriteLibrary").Text)
             Assert.Equal("Available Firmware Version 1.13", main.Controls.Find("lblFwVersion", True)(0).Text)
@@ -17,8 +16,7 @@ Public Class ControllerTests
     Public Sub SendClipsToTheController()
         Dim dir = Ui.NewFolder()
         Using controller As New StandIn("V8")
-            Dim main = Ui.Start(StandIn.Port)
-            Ui.WaitFor(Function() Ui.Status(main, 3) = "Model: V8")
+            Dim main = controller.Start("V8")
             Dim clips = {LibraryTests.Clip(dir, "a.wav", 3000), LibraryTests.Clip(dir, "b.mp3", 7000)}
             Ui.PickFiles("Please Select Files", clips)
             Ui.Press(main, "BtnAddClip")
@@ -34,8 +32,7 @@ Public Class FirmwareTests
     <Fact>
     Public Sub UpdateFirmwareSendsEveryRecordAndResets()
         Using controller As New StandIn("V8")
-            Dim main = Ui.Start(StandIn.Port)
-            Ui.WaitFor(Function() Ui.Status(main, 3) = "Model: V8")
+            Dim main = controller.Start("V8")
             ' "Full Size SD card?", then "Reset V8 and apply Firmware update?"
             Ui.Answer("WindowsApplication1", Sub(d) Ui.Click(d, "Yes"))
             Ui.Answer("WindowsApplication1", Sub(d) Ui.Click(d, "Yes"))
@@ -47,8 +44,7 @@ Public Class FirmwareTests
     <Fact>
     Public Sub UpdateQrCodeSendsThePicture()
         Using controller As New StandIn("E3+")
-            Dim main = Ui.Start(StandIn.Port)
-            Ui.WaitFor(Function() Ui.Status(main, 3) = "Model: E3+")
+            Dim main = controller.Start("E3+")
             Ui.Press(main, "BtnQRcode")
             Assert.Equal("QR Code Transmission Complete", Ui.Status(main, 1))
             Assert.Equal(FrmInterface.ConvertToByteArray(QRimage), controller.Memory("QR.BIN"))

@@ -30,6 +30,22 @@ Public Class LibraryTests
     End Sub
 
     <Fact>
+    Public Sub SelectAudioClipsTakesNoClipThatFillsTheAudioMemory()
+        Dim dir = Ui.NewFolder()
+        ' 8 bytes of table for the clip and 7808 KiB - 8 of audio reach the E3's 7808 KiB exactly.
+        Dim full = Clip(dir, "full.wav", 7808 * 1024 - 8), fits = Clip(dir, "fits.wav", 7808 * 1024 - 9)
+        Dim main = Ui.Start(Nothing)
+        Ui.PickFiles("Please Select Files", full)
+        Ui.Press(main, "BtnAddClip")
+        Assert.Empty(Listed(main))
+        Assert.Equal("0 Files Loaded. " & 7808 * 1024 & " Bytes Avaliable", Ui.Status(main, 1))
+        Ui.PickFiles("Please Select Files", fits)
+        Ui.Press(main, "BtnAddClip")
+        Assert.Equal({fits}, Listed(main))
+        main.Close()
+    End Sub
+
+    <Fact>
     Public Sub SaveLibraryFileWritesTheTableAndTheClips()
         Dim dir = Ui.NewFolder()
         Dim a = Clip(dir, "a.wav", 3000), b = Clip(dir, "b.mp3", 70000)

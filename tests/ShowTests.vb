@@ -39,8 +39,7 @@ Public Class ShowTests
             File.WriteAllBytes(Path.Combine(dir, i.ToString("000") & ".V8S"), E3Show(1000 * i, shows(i), i))
         Next
         Using controller As New StandIn("E3")
-            Dim main = Ui.Start(StandIn.Port)
-            Ui.WaitFor(Function() Ui.Status(main, 3) = "Model: E3")
+            Dim main = controller.Start("E3")
             OpenShows(main, dir)
             Assert.Equal({"100", "5000", "0", "300", "0", "0", "0", "0", "0", "0"}, ListedLengths(main))
             Assert.Equal("Show Loading Complete. Loaded 4 shows", Ui.Status(main, 1))
@@ -91,8 +90,7 @@ Public Class ShowTests
         Next
         Dim names = {"000.CFG", "001.V8S", "002.V8S", "003.V8S"}
         Using controller As New StandIn("V8")
-            Dim main = Ui.Start(StandIn.Port)
-            Ui.WaitFor(Function() Ui.Status(main, 3) = "Model: V8")
+            Dim main = controller.Start("V8")
             OpenShows(main, dir)
             Assert.Equal({"0", "2500", "40", "0", "0", "0", "0", "0", "0", "0"}, ListedLengths(main))
             Assert.Equal("# 2 Start", main.Controls.Find("LblTriggerAValue", True)(0).Text)

@@ -22,6 +22,13 @@ Public Class StandIn
         Return File.ReadAllBytes(Path.Combine(Folder, name))
     End Function
 
+    ''' <summary>Starts the program on Port and waits until it has identified the controller as model.</summary>
+    Public Function Start(model As String) As FrmInterface
+        Dim main = Ui.Start(Port)
+        Ui.WaitFor(Function() Ui.Status(main, 3) = "Model: " & model)
+        Return main
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         _process.StandardInput.Close()
         _process.WaitForExit(10000)

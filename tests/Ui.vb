@@ -111,7 +111,8 @@ Public Class Ui
     ''' <summary>Answers the next file dialog with these files.</summary>
     Public Shared Sub PickFiles(title As String, ParamArray files As String())
         Answer(title, Sub(d)
-                          Find(Of ComboBox)(d, "").Text = String.Join(" ", files.Select(Function(f) """" & f & """"))
+                          Dim fileName = d.Controls.OfType(Of ComboBox).First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)
+                          fileName.Text = String.Join(" ", files.Select(Function(f) """" & f & """"))
                           Click(d, "Open")
                       End Sub)
     End Sub
