@@ -1262,7 +1262,7 @@ L0:
 
     Public Sub Open_cfg()
         On Error GoTo L0
-        ' The name is the "000.CFG" written by Save_Toc, in its case, as file names on Mono keep case.
+        ' The name is spelt as Save_Toc writes it, "000.CFG": off Windows, file names keep their case.
         ' The file needs at least 303 bytes for the names read below.
         Dim filename As String = ProjectDir & "\000.CFG"
         If Len(filename) Then
