@@ -231,7 +231,7 @@ L0:
         ' "O" for normally open (anything else means normally closed). The table of contents
         ' follows.
         ShowCount = serialrxtext(1)
-        LblShowCount.Text = ShowCount
+        UpdatelblShowCount(ShowCount)
 
         If Chr(serialrxtext(2)) = "Y" Then
             AmbientMode = True

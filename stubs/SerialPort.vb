@@ -123,9 +123,12 @@ Namespace Global.System.IO.Ports
             Write(bytes, 0, bytes.Length)
         End Sub
 
+        ''' <summary>Writes from the UI thread and from DataReceived's thread go out one at a time, each once.</summary>
         Public Sub Write(buffer As Byte(), offset As Integer, count As Integer)
-            _writer.Write(buffer, offset, count)
-            _writer.Flush()
+            SyncLock _writer
+                _writer.Write(buffer, offset, count)
+                _writer.Flush()
+            End SyncLock
         End Sub
 
         Public Sub Close()

@@ -8,8 +8,8 @@ Imports System.Threading
 Public Class Ui
     ''' <summary>Answers for the dialogs still to come, by dialog title, first come first used.</summary>
     Public Shared ReadOnly Answers As New List(Of KeyValuePair(Of String, Action(Of Form)))
-    Private Shared _answerer As Threading.Timer
-    Private Shared ReadOnly _answered As New HashSet(Of Form), _known As New HashSet(Of Form)
+    Private Shared _answerer As Thread
+    Private Shared ReadOnly _answered As New Concurrent.ConcurrentDictionary(Of Form, Boolean), _known As New HashSet(Of Form)
 
     Public Shared Sub Answer(title As String, act As Action(Of Form))
         SyncLock Answers
@@ -18,35 +18,39 @@ Public Class Ui
     End Sub
 
     Private Shared Sub AnswerOpenDialogs()
+        Dim open As Form()
+        Try
+            open = Application.OpenForms.Cast(Of Form).ToArray()
+        Catch ex As InvalidOperationException
+            Return
+        End Try
+        Dim due As New List(Of KeyValuePair(Of Form, Action(Of Form)))
+        ' Only the lists are locked: the dialogs are called outside, so no thread waits on another's lock.
         SyncLock Answers
-            Try
-                ' A dialog shown again keeps its handle and is not listed as open again: keep it.
-                _known.UnionWith(Application.OpenForms.Cast(Of Form))
-            Catch ex As InvalidOperationException
-                Return
-            End Try
+            ' A dialog shown again keeps its handle and is not listed as open again: keep it.
+            _known.UnionWith(open)
             _known.RemoveWhere(Function(f) f.IsDisposed)
             For Each f In _known
-                If Not f.Visible OrElse _answered.Contains(f) Then Continue For
+                If Not f.Visible OrElse Not f.IsHandleCreated OrElse _answered.ContainsKey(f) Then Continue For
                 Dim i = Answers.FindIndex(Function(a) a.Key = f.Text)
                 If i < 0 Then Continue For
-                Dim act = Answers(i).Value
+                due.Add(New KeyValuePair(Of Form, Action(Of Form))(f, Answers(i).Value))
                 Answers.RemoveAt(i)
-                _answered.Add(f)
-                Dim dialog = f
-                Dim hidden As EventHandler = Nothing
-                hidden = Sub()
-                             SyncLock Answers
-                                 _answered.Remove(dialog)
-                             End SyncLock
-                             RemoveHandler dialog.VisibleChanged, hidden
-                         End Sub
-                f.BeginInvoke(New MethodInvoker(Sub()
-                                                    AddHandler dialog.VisibleChanged, hidden
-                                                    act(dialog)
-                                                End Sub))
+                _answered(f) = True
             Next
         End SyncLock
+        For Each pair In due
+            Dim dialog = pair.Key, act = pair.Value
+            Dim hidden As EventHandler = Nothing
+            hidden = Sub()
+                         _answered.TryRemove(dialog, Nothing)
+                         RemoveHandler dialog.VisibleChanged, hidden
+                     End Sub
+            dialog.BeginInvoke(New MethodInvoker(Sub()
+                                                     AddHandler dialog.VisibleChanged, hidden
+                                                     act(dialog)
+                                                 End Sub))
+        Next
     End Sub
 
     Public Shared Function Find(Of T As Control)(parent As Control, Optional text As String = Nothing) As T
@@ -58,13 +62,28 @@ Public Class Ui
         Return Nothing
     End Function
 
+    ''' <summary>Clicks as the mouse does, focus first: a text box gives up its caret on its own thread.</summary>
     Public Shared Sub Click(parent As Control, text As String)
-        Find(Of Button)(parent, text).PerformClick()
+        Dim btn = Find(Of Button)(parent, text)
+        btn.Focus()
+        btn.PerformClick()
     End Sub
 
     ''' <summary>Starts the program; port Nothing stands for a machine with no port listed.</summary>
     Public Shared Function Start(port As String) As FrmInterface
-        If _answerer Is Nothing Then _answerer = New Threading.Timer(Sub() AnswerOpenDialogs(), Nothing, 100, 100)
+        If _answerer Is Nothing Then
+            _answerer = New Thread(Sub()
+                                       Do
+                                           Thread.Sleep(100)
+                                           AnswerOpenDialogs()
+                                       Loop
+                                   End Sub) With {.IsBackground = True}
+            _answerer.Start()
+        End If
+        ' Answers a failed test left unused are not given to this one's dialogs.
+        SyncLock Answers
+            Answers.Clear()
+        End SyncLock
         Answer("Select Com Port", Sub(d)
                                       Dim ports = Find(Of ComboBox)(d)
                                       If port Is Nothing Then ports.Items.Clear() Else ports.SelectedItem = port
@@ -83,14 +102,27 @@ Public Class Ui
         Return main
     End Function
 
+    ''' <summary>
+    ''' Pumps this thread's messages until done, but not while the program shows a dialog on
+    ''' DataReceived's thread: Mono has one caret, blinked on whichever thread started it, and two
+    ''' threads drawing it crash the process.
+    ''' </summary>
     Public Shared Sub WaitFor(done As Func(Of Boolean), Optional seconds As Integer = 30)
         Dim until = DateTime.Now.AddSeconds(seconds)
         While Not done()
             If DateTime.Now > until Then Throw New TimeoutException("Waited " & seconds & " s")
-            Application.DoEvents()
+            If Not DialogOnAnotherThread() Then Application.DoEvents()
             Thread.Sleep(10)
         End While
     End Sub
+
+    Private Shared Function DialogOnAnotherThread() As Boolean
+        Try
+            Return Application.OpenForms.Cast(Of Form).Any(Function(f) f.Visible AndAlso f.Modal AndAlso f.InvokeRequired)
+        Catch ex As InvalidOperationException
+            Return True
+        End Try
+    End Function
 
     Public Shared Function Status(main As FrmInterface, n As Integer) As String
         Return main.Controls.OfType(Of StatusStrip).First().Items("ToolStripStatusLabel" & n).Text
