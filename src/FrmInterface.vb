@@ -893,7 +893,7 @@ SendAudio:
 
             ' Offsets continue from the end of the short first block. Example: a 5000-byte package
             ' with 3 clips sends 2024, 2048, then 928 bytes.
-            For i = (2048 - intialFillerSize) To AudioPackageSize Step 2048
+            For i = (2048 - intialFillerSize) To AudioPackageSize - 1 Step 2048
                 If (i + 2048) > AudioPackageSize Then
                     SerialPort1.Write(tmpbuf, i, AudioPackageSize - i)
                 Else

@@ -17,7 +17,8 @@ Public Class ControllerTests
         Dim dir = Ui.NewFolder()
         Using controller As New StandIn("V8")
             Dim main = controller.Start("V8")
-            Dim clips = {LibraryTests.Clip(dir, "a.wav", 3000), LibraryTests.Clip(dir, "b.mp3", 7000)}
+            ' The audio ends on a block boundary: 2048 - 16 in the first block, then three of 2048.
+            Dim clips = {LibraryTests.Clip(dir, "a.wav", 3000), LibraryTests.Clip(dir, "b.mp3", 5176)}
             Ui.PickFiles("Please Select Files", clips)
             Ui.Press(main, "BtnAddClip")
             Ui.Press(main, "BtnWriteLibrary")

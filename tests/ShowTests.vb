@@ -82,8 +82,8 @@ Public Class ShowTests
     <Fact>
     Public Sub V8ShowsOpenSaveWriteAndReadBack()
         Dim dir = Ui.NewFolder()
-        ' Shows 1 to 3 without ambient show 0; show 3 is empty.
-        Dim lengths = {0, 2500, 40, 0}
+        ' Shows 1 to 3 without ambient show 0; the last one read holds data.
+        Dim lengths = {0, 2500, 40, 300}
         File.WriteAllBytes(Path.Combine(dir, "000.CFG"), V8Config(lengths, 2 Or 4))
         For i = 1 To 3
             File.WriteAllBytes(Path.Combine(dir, i.ToString("000") & ".V8S"), Data(lengths(i), i))
@@ -92,7 +92,7 @@ Public Class ShowTests
         Using controller As New StandIn("V8")
             Dim main = controller.Start("V8")
             OpenShows(main, dir)
-            Assert.Equal({"0", "2500", "40", "0", "0", "0", "0", "0", "0", "0"}, ListedLengths(main))
+            Assert.Equal({"0", "2500", "40", "300", "0", "0", "0", "0", "0", "0"}, ListedLengths(main))
             Assert.Equal("# 2 Start", main.Controls.Find("LblTriggerAValue", True)(0).Text)
             Assert.Equal("Fog machine     ", OutputNames(0))
 

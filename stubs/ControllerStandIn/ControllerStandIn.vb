@@ -167,7 +167,8 @@ Module ControllerStandIn
         Dim table = LoadTable()
         Send(table)
         Dim show = If(Ambient(table), 0, 1)
-        Dim last = ShowCount(table) - show
+        ' The program reads shows 1 to the show count, or 0 to one less with an ambient show.
+        Dim last = ShowCount(table) - If(Ambient(table), 1, 0)
         ReadExact(1)
         If ShowLength(table, show) = 0 Then Return
         Send(ShowData(show))
