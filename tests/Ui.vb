@@ -98,6 +98,8 @@ Public Class Ui
         AudioPackageSize = 0
         ProjectName = ""
         Dim main As New FrmInterface
+        ' The file dialog opens where the last one was left; were that folder gone, it would stop with a message.
+        main.OpenFileDialog1.InitialDirectory = Path.GetTempPath()
         main.Show()
         Return main
     End Function
