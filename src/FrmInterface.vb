@@ -5,8 +5,8 @@ Public Class FrmInterface
     Public WithEvents StateEngine As StateEngine
 
     Private Sub frmInterface_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        ' Any error, for example the port failing to open, jumps to L0 and skips the rest of setup
-        ' without a message.
+        ' Any error, for example the port failing to open, jumps to L0, which skips the rest of
+        ' setup, leaves the program offline and shows the error in the status bar.
         On Error GoTo L0
         StateEngine = New StateEngine()
 
@@ -72,6 +72,7 @@ Public Class FrmInterface
             SerialPort1.Write("V")
         End If
 L0:
+        If Err.Number <> 0 Then OfflineMode = True : UpdateStatusLabel1(Err.Description)
     End Sub
 
     ''' <summary>
@@ -708,9 +709,10 @@ L0:
             End If
 
             CurrentShow = CurrentShow + 1
-            ' The last show sent is number ShowCount. After it, CurrentShow is reset to 1 and the
-            ' state returns to Standby.
-            If CurrentShow > ShowCount Then
+            ' The last show sent is number ShowCount, or ShowCount − 1 when show 0 is the ambient
+            ' show, as GetNextShow reads them. After it, CurrentShow is reset to 1 and the state
+            ' returns to Standby.
+            If CurrentShow > ShowCount - If(AmbientMode, 1, 0) Then
                 CurrentShow = 1
                 StateEngine.State = States.Standby
                 UpdateStatusLabel1("Download Complete")
@@ -739,8 +741,8 @@ L0:
 
     'Load existing library, choose to add new files to library
     Private Sub LoadPlayList(start As Integer, vfiles As String())
-        ' Each pass of the For loop fills slot i with the next file that has a valid extension.
-        ' The While loop only skips over rejected extensions.
+        ' Each pass of the For loop fills slot i with the next file that has a valid extension
+        ' and fits. The While loop skips over rejected extensions and clips that do not fit.
         Dim fileLengthSum, loadCount As Integer
         loadCount = 0
         ProgressBar1.Maximum = CurrentController.AudioRam
@@ -766,6 +768,9 @@ L0:
                     ProgressBar1.Value = AudioPackageSize
                     ProgressBar1.Refresh()
                     loadCount = loadCount + 1
+                Else
+                    loadCount = loadCount + 1
+                    Continue While
                 End If
                 Exit While
             End While
@@ -879,7 +884,7 @@ L0:
             ' If the controller sends "Error!", the same first block is sent again.
             FeedMe = False
 SendAudio:
-            SerialPort1.Write(tmpbuf, 0, 2048 - intialFillerSize)
+            SerialPort1.Write(tmpbuf, 0, Math.Min(2048 - intialFillerSize, AudioPackageSize))
             Do
                 If Retry = True Then
                     Retry = False

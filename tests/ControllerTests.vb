@@ -17,14 +17,21 @@ Public Class ControllerTests
         Dim dir = Ui.NewFolder()
         Using controller As New StandIn("V8")
             Dim main = controller.Start("V8")
+            ' Audio shorter than the first block goes out whole in that block.
+            Dim small = LibraryTests.Clip(dir, "small.wav", 1000)
+            Ui.PickFiles("Please Select Files", small)
+            Ui.Press(main, "BtnAddClip")
+            Ui.Press(main, "BtnWriteLibrary")
+            Assert.Equal(File.ReadAllBytes(small), controller.Memory("CLIP001.BIN"))
             ' The audio ends on a block boundary: 2048 - 16 in the first block, then three of 2048.
             Dim clips = {LibraryTests.Clip(dir, "a.wav", 3000), LibraryTests.Clip(dir, "b.mp3", 5176)}
             Ui.PickFiles("Please Select Files", clips)
             Ui.Press(main, "BtnAddClip")
             Ui.Press(main, "BtnWriteLibrary")
             Assert.Equal("Audio Library Transmission Complete", Ui.Status(main, 1))
-            Assert.Equal(File.ReadAllBytes(clips(0)), controller.Memory("CLIP001.BIN"))
+            ' CLIP002.BIN is new and kept after CLIP001.BIN, which the short audio left.
             Assert.Equal(File.ReadAllBytes(clips(1)), controller.Memory("CLIP002.BIN"))
+            Assert.Equal(File.ReadAllBytes(clips(0)), controller.Memory("CLIP001.BIN"))
             main.Close()
         End Using
     End Sub

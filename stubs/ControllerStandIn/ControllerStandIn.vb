@@ -205,7 +205,7 @@ Module ControllerStandIn
         End If
         Keep("TOC.BIN", table)
         Reply("FeedMe")
-        Dim first = If(Ambient(table), 0, 1), last = ShowCount(table)
+        Dim first = If(Ambient(table), 0, 1), last = ShowCount(table) - If(Ambient(table), 1, 0)
         For show = first To last
             Dim length = ShowLength(table, show)
             Dim data As Byte() = {}
