@@ -146,6 +146,11 @@ Module ControllerStandIn
         Return If(E3Layout, table(2) = Asc("Y"), (table(161) And 1) = 1)
     End Function
 
+    ''' <summary>The last show the program reads and writes: shows 1 to the show count, or 0 to one less with an ambient show.</summary>
+    Private Function LastShow(table As Byte()) As Integer
+        Return ShowCount(table) - If(Ambient(table), 1, 0)
+    End Function
+
     Private Function ShowLength(table As Byte(), show As Integer) As Integer
         If show > 9 Then Return 0
         Return BitConverter.ToInt32(table, EntryOffset(show) + 4)
@@ -167,8 +172,7 @@ Module ControllerStandIn
         Dim table = LoadTable()
         Send(table)
         Dim show = If(Ambient(table), 0, 1)
-        ' The program reads shows 1 to the show count, or 0 to one less with an ambient show.
-        Dim last = ShowCount(table) - If(Ambient(table), 1, 0)
+        Dim last = LastShow(table)
         ReadExact(1)
         If ShowLength(table, show) = 0 Then Return
         Send(ShowData(show))
@@ -205,7 +209,7 @@ Module ControllerStandIn
         End If
         Keep("TOC.BIN", table)
         Reply("FeedMe")
-        Dim first = If(Ambient(table), 0, 1), last = ShowCount(table) - If(Ambient(table), 1, 0)
+        Dim first = If(Ambient(table), 0, 1), last = LastShow(table)
         For show = first To last
             Dim length = ShowLength(table, show)
             Dim data As Byte() = {}
