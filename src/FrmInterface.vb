@@ -274,9 +274,6 @@ L0:
         ' _rxCount is cleared by BtnReadShows_Click, so the first chunk of a read starts a new
         ' buffer.
         If _rxCount = 0 Then
-            ReDim _toCbuffer(serialrxtext.Length)
-            ' After this assignment _toCbuffer refers to the received array itself. The array made
-            ' by the ReDim above is dropped.
             _toCbuffer = serialrxtext
         Else
             ReDim _toCbuffer(_toCbuffer.Length + serialrxtext.Length)
@@ -324,7 +321,7 @@ L0:
     End Sub
 
     'Receive data from V8
-    Private Sub ReceiveV8Shows(ByVal serialrxtext As Object)
+    Private Sub ReceiveV8Shows(ByVal serialrxtext As Byte())
         ReceiveV8Toc(serialrxtext)
         If AmbientMode = True Then CurrentShow = 0 Else CurrentShow = 1
         StateEngine.State = States.GetNextShow
@@ -345,7 +342,6 @@ L0:
     'Receive V8 Table of Contents data and change visible label accordingly
     Public Sub ReceiveV8Toc(ByVal serialrxtext As Byte())
         If _rxCount = 0 Then
-            ReDim _toCbuffer(serialrxtext.Length)
             _toCbuffer = serialrxtext
         Else
             ReDim _toCbuffer(_toCbuffer.Length + serialrxtext.Length)
@@ -693,7 +689,7 @@ L0:
     ''' block of at most 2048 bytes. Example: a 5000-byte show goes out as 2048, 2048, then 904, and
     ''' the reply after that starts the next show.
     ''' </summary>
-    Private Sub SendNextShow(ByVal serialrxtext As Object)
+    Private Sub SendNextShow(ByVal serialrxtext As String)
         ' Controller replies are 6 bytes, so the next call waits for a full reply.
         SerialPort1.ReceivedBytesThreshold = 6
         If _currentShowLength > 2048 Then
@@ -1130,7 +1126,7 @@ L0:
     ''' </summary>
     Public Function Save_Show() As Boolean
         On Error GoTo L0
-        Dim filename As Object = ProjectName & Format(CurrentShow, "000") & ".V8S"
+        Dim filename As String = ProjectName & Format(CurrentShow, "000") & ".V8S"
         If Len(filename) Then
             If File.Exists(filename) Then File.Delete(filename)
         End If
@@ -1167,7 +1163,7 @@ L0:
     ''' </summary>
     Public Function Save_V8_Show() As Boolean
         On Error GoTo L0
-        Dim filename As Object = ProjectName & Format(CurrentShow, "000") & ".V8S"
+        Dim filename As String = ProjectName & Format(CurrentShow, "000") & ".V8S"
         If Len(filename) Then
             If File.Exists(filename) Then File.Delete(filename)
         End If
@@ -1184,7 +1180,7 @@ L0:
 
     Public Function Save_Toc() As Boolean
         On Error GoTo L0
-        Dim filename As Object = ProjectName & Format(0, "000") & ".CFG"
+        Dim filename As String = ProjectName & Format(0, "000") & ".CFG"
         If Len(filename) Then
             If File.Exists(filename) Then File.Delete(filename)
         End If
@@ -1718,7 +1714,6 @@ L0:
                     Continue For
                 Case vbLf
                     fwbytes.Add(b)
-                    Array.Clear(b, 0, 0)
                     ' A new array is needed here because the one just added to fwbytes must keep
                     ' its contents.
                     ReDim b(0)

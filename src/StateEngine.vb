@@ -3,11 +3,11 @@ Public Class StateEngine
 
     Public Event StateChanged As EventHandler(Of StateChangedEventArgs)
 
-    Public Property State() As Object
+    Public Property State() As States
         Get
             Return _currentState
         End Get
-        Set(ByVal value As Object)
+        Set(ByVal value As States)
             ' The event is raised on every assignment, even when the state does not change.
             _currentState = value
             Dim args As StateChangedEventArgs = New StateChangedEventArgs
