@@ -243,10 +243,10 @@ L0:
         End If
 
         If Chr(serialrxtext(3)) = "O" Then
-            TriggerMode = 0
+            TriggerMode = Trigger.NormallyOpen
             UpdateLblTriggerText("N.O.")
         Else
-            TriggerMode = 1
+            TriggerMode = Trigger.NormallyClosed
             UpdateLblTriggerText("N.C.")
         End If
         ReceiveToc(serialrxtext)
@@ -394,10 +394,10 @@ L0:
             End If
 
             If (_toCbuffer(161) And 2) Then
-                TriggerMode = 1
+                TriggerMode = Trigger.NormallyClosed
                 UpdateLblTriggerText("N.C")
             Else
-                TriggerMode = 0
+                TriggerMode = Trigger.NormallyOpen
                 UpdateLblTriggerText("N.O")
             End If
 
@@ -1306,10 +1306,10 @@ L0:
                 End If
 
                 If (_toCbuffer(161) And 2) Then
-                    TriggerMode = 1
+                    TriggerMode = Trigger.NormallyClosed
                     UpdateLblTriggerText("N.C")
                 Else
-                    TriggerMode = 0
+                    TriggerMode = Trigger.NormallyOpen
                     UpdateLblTriggerText("N.O")
                 End If
 
@@ -1469,7 +1469,7 @@ L0:
             'send config
             dataItem = 0
             If AmbientMode = True Then dataItem = dataItem Or 1
-            If TriggerMode = 1 Then dataItem = dataItem Or 2
+            If TriggerMode = Trigger.NormallyClosed Then dataItem = dataItem Or 2
             If LockMode = True Then dataItem = dataItem Or 4
             'reference lib_file vector
             Dim RefNum As Byte
@@ -1523,7 +1523,7 @@ L0:
             'send config
             dataItem = 0
             If AmbientMode = True Then dataItem = dataItem Or 1
-            If TriggerMode = 1 Then dataItem = dataItem Or 2
+            If TriggerMode = Trigger.NormallyClosed Then dataItem = dataItem Or 2
             If LockMode = True Then dataItem = dataItem Or 4
             'reference lib_file vector
             Dim RefNum As Byte

@@ -51,7 +51,7 @@ Public Module Globals
 
     Public Enum Trigger As Integer
         NormallyOpen = 0
-        Normallyclosed
+        NormallyClosed
     End Enum
 
     ''' <summary>
