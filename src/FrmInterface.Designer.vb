@@ -44,7 +44,7 @@ Partial Class FrmInterface
         Me.LblShowCount = New System.Windows.Forms.Label()
         Me.Label7 = New System.Windows.Forms.Label()
         Me.Label6 = New System.Windows.Forms.Label()
-        Me.lbltrgBlbl = New System.Windows.Forms.Label()
+        Me.LblTriggerBCaption = New System.Windows.Forms.Label()
         Me.Label4 = New System.Windows.Forms.Label()
         Me.Label3 = New System.Windows.Forms.Label()
         Me.Label2 = New System.Windows.Forms.Label()
@@ -178,7 +178,7 @@ Partial Class FrmInterface
         Me.TabPage2.Controls.Add(Me.LblShowCount)
         Me.TabPage2.Controls.Add(Me.Label7)
         Me.TabPage2.Controls.Add(Me.Label6)
-        Me.TabPage2.Controls.Add(Me.lbltrgBlbl)
+        Me.TabPage2.Controls.Add(Me.LblTriggerBCaption)
         Me.TabPage2.Controls.Add(Me.Label4)
         Me.TabPage2.Controls.Add(Me.Label3)
         Me.TabPage2.Controls.Add(Me.Label2)
@@ -284,14 +284,14 @@ Partial Class FrmInterface
         Me.Label6.TabIndex = 15
         Me.Label6.Text = "Lockout:"
         '
-        'lbltrgBlbl
+        'LblTriggerBCaption
         '
-        Me.lbltrgBlbl.AutoSize = True
-        Me.lbltrgBlbl.Location = New System.Drawing.Point(561, 113)
-        Me.lbltrgBlbl.Name = "lbltrgBlbl"
-        Me.lbltrgBlbl.Size = New System.Drawing.Size(53, 13)
-        Me.lbltrgBlbl.TabIndex = 14
-        Me.lbltrgBlbl.Text = "Trigger B:"
+        Me.LblTriggerBCaption.AutoSize = True
+        Me.LblTriggerBCaption.Location = New System.Drawing.Point(561, 113)
+        Me.LblTriggerBCaption.Name = "LblTriggerBCaption"
+        Me.LblTriggerBCaption.Size = New System.Drawing.Size(53, 13)
+        Me.LblTriggerBCaption.TabIndex = 14
+        Me.LblTriggerBCaption.Text = "Trigger B:"
         '
         'Label4
         '
@@ -542,7 +542,7 @@ Partial Class FrmInterface
     Friend WithEvents BtnFirmware As System.Windows.Forms.Button
     Friend WithEvents Label7 As System.Windows.Forms.Label
     Friend WithEvents Label6 As System.Windows.Forms.Label
-    Friend WithEvents lbltrgBlbl As System.Windows.Forms.Label
+    Friend WithEvents LblTriggerBCaption As System.Windows.Forms.Label
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label

@@ -199,10 +199,10 @@ L0:
             Else
                 LblTriggerBValue.Visible = False
             End If
-            If lbltrgBlbl.InvokeRequired Then
-                lbltrgBlbl.Invoke(New MethodInvoker(Sub() lbltrgBlbl.Visible = False))
+            If LblTriggerBCaption.InvokeRequired Then
+                LblTriggerBCaption.Invoke(New MethodInvoker(Sub() LblTriggerBCaption.Visible = False))
             Else
-                lbltrgBlbl.Visible = False
+                LblTriggerBCaption.Visible = False
             End If
         End If
 
@@ -226,15 +226,15 @@ L0:
     Dim _toCbuffer As Byte()
 
     'Receive E3 show data and process accordingly
-    Private Sub ReceiveShows(ByVal serialrxtext As Byte())
+    Private Sub ReceiveShows(ByVal rxBytes As Byte())
 
         ' E3 reply layout: byte 1 is the show count, byte 2 is "Y" for ambient mode, and byte 3 is
         ' "O" for normally open (anything else means normally closed). The table of contents
         ' follows.
-        ShowCount = serialrxtext(1)
+        ShowCount = rxBytes(1)
         UpdatelblShowCount(ShowCount)
 
-        If Chr(serialrxtext(2)) = "Y" Then
+        If Chr(rxBytes(2)) = "Y" Then
             AmbientMode = True
             UpdateLblAmbientText("Yes")
         Else
@@ -242,14 +242,14 @@ L0:
             UpdateLblAmbientText("No")
         End If
 
-        If Chr(serialrxtext(3)) = "O" Then
+        If Chr(rxBytes(3)) = "O" Then
             TriggerMode = Trigger.NormallyOpen
             UpdateLblTriggerText("N.O.")
         Else
             TriggerMode = Trigger.NormallyClosed
             UpdateLblTriggerText("N.C.")
         End If
-        ReceiveToc(serialrxtext)
+        ReceiveToc(rxBytes)
         ' In ambient mode show 0 exists and is read first. Otherwise shows start at 1.
         If AmbientMode = True Then CurrentShow = 0 Else CurrentShow = 1
         ' The state changes before "*" is written so the show data that follows is handled by
@@ -269,51 +269,51 @@ L0:
     End Sub
 
     'Receives Table of Contents for E3 or V8 show data and populates show list
-    Public Sub ReceiveToc(ByVal serialrxtext As Byte())
+    Public Sub ReceiveToc(ByVal rxBytes As Byte())
 
         ' _rxCount is cleared by BtnReadShows_Click, so the first chunk of a read starts a new
         ' buffer.
         If _rxCount = 0 Then
-            _toCbuffer = serialrxtext
+            _toCbuffer = rxBytes
         Else
-            ReDim _toCbuffer(_toCbuffer.Length + serialrxtext.Length)
-            Array.Copy(serialrxtext, 0, _toCbuffer, _rxCount, serialrxtext.Length)
+            ReDim _toCbuffer(_toCbuffer.Length + rxBytes.Length)
+            Array.Copy(rxBytes, 0, _toCbuffer, _rxCount, rxBytes.Length)
         End If
         ' _rxCount holds the length of the latest chunk, not a running total.
-        _rxCount = serialrxtext.Length
+        _rxCount = rxBytes.Length
 
         ' The entries are decoded from this chunk alone, so the whole table must arrive in one
         ' event. BtnReadShows_Click sets the threshold to ShowReadDataCount for that reason.
         If _rxCount = CurrentController.ShowReadDataCount Then
             For i = 0 To 9
                 ' Entry i starts 16 bytes apart, offset by the 3 header bytes. Example: for show
-                ' 2, bufferKey is 35, the start is bytes 36–39, the length is 40–43, and the clip
+                ' 2, entryOffset is 35, the start is bytes 36–39, the length is 40–43, and the clip
                 ' number is byte 44.
-                Dim bufferKey As Integer = i * 16 + 3
+                Dim entryOffset As Integer = i * 16 + 3
                 With Toc(i)
                     ' BitConverter reads in the machine's byte order. The Raw bytes below are kept
                     ' exactly as received so Save_Show can write them back unchanged.
-                    .ShowStart = BitConverter.ToUInt32(serialrxtext, 1 + bufferKey)
-                    .ShowLength = BitConverter.ToUInt32(serialrxtext, 5 + bufferKey)
-                    .AudioClipNum = serialrxtext(9 + bufferKey)
+                    .ShowStart = BitConverter.ToUInt32(rxBytes, 1 + entryOffset)
+                    .ShowLength = BitConverter.ToUInt32(rxBytes, 5 + entryOffset)
+                    .AudioClipNum = rxBytes(9 + entryOffset)
                     ' Clip, volume and delay values are limited to 0–99. Anything larger is stored
                     ' as 0.
                     If .AudioClipNum > 99 Then .AudioClipNum = 0
-                    .AudioVolumeNum = serialrxtext(10 + bufferKey)
+                    .AudioVolumeNum = rxBytes(10 + entryOffset)
                     If .AudioVolumeNum > 99 Then .AudioVolumeNum = 0
-                    .PreShowDelay = serialrxtext(11 + bufferKey)
+                    .PreShowDelay = rxBytes(11 + entryOffset)
                     If .PreShowDelay > 99 Then .PreShowDelay = 0
-                    .PostShowDelay = serialrxtext(12 + bufferKey)
+                    .PostShowDelay = rxBytes(12 + entryOffset)
                     If .PostShowDelay > 99 Then .PostShowDelay = 0
-                    .Configuration = serialrxtext(13 + bufferKey)
-                    .RawShowStart0 = serialrxtext(1 + bufferKey)
-                    .RawShowStart1 = serialrxtext(2 + bufferKey)
-                    .RawShowStart2 = serialrxtext(3 + bufferKey)
-                    .RawShowStart3 = serialrxtext(4 + bufferKey)
-                    .RawShowLength4 = serialrxtext(5 + bufferKey)
-                    .RawShowLength5 = serialrxtext(6 + bufferKey)
-                    .RawShowLength6 = serialrxtext(7 + bufferKey)
-                    .RawShowLength7 = serialrxtext(8 + bufferKey)
+                    .Configuration = rxBytes(13 + entryOffset)
+                    .RawShowStart0 = rxBytes(1 + entryOffset)
+                    .RawShowStart1 = rxBytes(2 + entryOffset)
+                    .RawShowStart2 = rxBytes(3 + entryOffset)
+                    .RawShowStart3 = rxBytes(4 + entryOffset)
+                    .RawShowLength4 = rxBytes(5 + entryOffset)
+                    .RawShowLength5 = rxBytes(6 + entryOffset)
+                    .RawShowLength6 = rxBytes(7 + entryOffset)
+                    .RawShowLength7 = rxBytes(8 + entryOffset)
                 End With
             Next
             RebuildShowList()
@@ -321,8 +321,8 @@ L0:
     End Sub
 
     'Receive data from V8
-    Private Sub ReceiveV8Shows(ByVal serialrxtext As Byte())
-        ReceiveV8Toc(serialrxtext)
+    Private Sub ReceiveV8Shows(ByVal rxBytes As Byte())
+        ReceiveV8Toc(rxBytes)
         If AmbientMode = True Then CurrentShow = 0 Else CurrentShow = 1
         StateEngine.State = States.GetNextShow
         If Toc(CurrentShow).ShowLength = 0 Then
@@ -340,14 +340,14 @@ L0:
     End Sub
 
     'Receive V8 Table of Contents data and change visible label accordingly
-    Public Sub ReceiveV8Toc(ByVal serialrxtext As Byte())
+    Public Sub ReceiveV8Toc(ByVal rxBytes As Byte())
         If _rxCount = 0 Then
-            _toCbuffer = serialrxtext
+            _toCbuffer = rxBytes
         Else
-            ReDim _toCbuffer(_toCbuffer.Length + serialrxtext.Length)
-            Array.Copy(serialrxtext, 0, _toCbuffer, _rxCount, serialrxtext.Length)
+            ReDim _toCbuffer(_toCbuffer.Length + rxBytes.Length)
+            Array.Copy(rxBytes, 0, _toCbuffer, _rxCount, rxBytes.Length)
         End If
-        _rxCount = serialrxtext.Length
+        _rxCount = rxBytes.Length
 
         ' The V8 block is 304 bytes. Bytes 0–159 are ten 16-byte show entries. Byte 160 is the
         ' show count, 161 the flag bits, 166 and 167 the trigger actions, and 172 the LCD value.
@@ -479,7 +479,7 @@ L0:
         End If
     End Sub
 
-    'Delegate that allows the code inside to be run in the context of thread that is owner of the lblTriggerMode
+    'Delegate that allows the code inside to be run in the context of thread that is owner of the LblTrigger
     Private Sub UpdateLblTriggerText(ByVal caption As String)
         If LblTrigger.InvokeRequired Then
             BeginInvoke(New MethodInvoker(Sub() LblTrigger.Text = caption))
@@ -488,7 +488,7 @@ L0:
         End If
     End Sub
 
-    'Delegate that allows the code inside to be run in the context of thread that is owner of the lblAmbientMode
+    'Delegate that allows the code inside to be run in the context of thread that is owner of the LblAmbient
     Private Sub UpdateLblAmbientText(ByVal caption As String)
         If LblAmbient.InvokeRequired Then
             BeginInvoke(New MethodInvoker(Sub() LblAmbient.Text = caption))
@@ -640,9 +640,9 @@ L0:
 #Region "Writing Data to Controller"
 
     'Get show data from sd card of controller
-    Private Sub GetNextShow(ByVal serialrxtext As Byte())
+    Private Sub GetNextShow(ByVal rxBytes As Byte())
         Dim numberOfShows As Integer
-        ShowBuffer(CurrentShow) = serialrxtext
+        ShowBuffer(CurrentShow) = rxBytes
         ' The last show index is ShowCount − 1 when show 0 is counted as the ambient show.
         ' Example: ambient with ShowCount 4 reads shows 0–3; without ambient it reads 1–4.
         If AmbientMode = True Then numberOfShows = ShowCount - 1 Else numberOfShows = ShowCount
@@ -873,14 +873,14 @@ L0:
             'send first packet plus fill, ensure it clears driver buffer if fed-me results
 
 
-            Dim intialFillerSize As UInt16 = 8 * AudioClipCount
+            Dim initialFillerSize As UInt16 = 8 * AudioClipCount
 
 
             ' FeedMe is cleared before sending so that only a reply to this block ends the wait.
             ' If the controller sends "Error!", the same first block is sent again.
             FeedMe = False
 SendAudio:
-            SerialPort1.Write(tmpbuf, 0, Math.Min(2048 - intialFillerSize, AudioPackageSize))
+            SerialPort1.Write(tmpbuf, 0, Math.Min(2048 - initialFillerSize, AudioPackageSize))
             Do
                 If Retry = True Then
                     Retry = False
@@ -894,7 +894,7 @@ SendAudio:
 
             ' Offsets continue from the end of the short first block. Example: a 5000-byte package
             ' with 3 clips sends 2024, 2048, then 928 bytes.
-            For i = (2048 - intialFillerSize) To AudioPackageSize - 1 Step 2048
+            For i = (2048 - initialFillerSize) To AudioPackageSize - 1 Step 2048
                 If (i + 2048) > AudioPackageSize Then
                     SerialPort1.Write(tmpbuf, i, AudioPackageSize - i)
                 Else
@@ -904,14 +904,14 @@ SendAudio:
                 ' Waits until DataReceived sets FeedMe on the serial thread.
                 While (Not FeedMe)
                 End While
-                ' A Dim with no initializer inside a loop keeps its value between passes, so v
-                ' counts the blocks sent.
-                Dim v As Integer
-                v = v + 1
-                If v <= ProgressBar1.Maximum Then ProgressBar1.Value = v
+                ' A Dim with no initializer inside a loop keeps its value between passes, so
+                ' blocksSent counts the blocks sent.
+                Dim blocksSent As Integer
+                blocksSent = blocksSent + 1
+                If blocksSent <= ProgressBar1.Maximum Then ProgressBar1.Value = blocksSent
 
                 FeedMe = False
-                intialFillerSize = 0
+                initialFillerSize = 0
 
 
 
@@ -1444,7 +1444,7 @@ L0:
             ' byte first, then clip, volume, pre-delay, post-delay, configuration and three &HFF
             ' bytes), then 4 bytes: show count, flag bits, &H20 and RefNum.
             SerialPort1.Write("d")
-            Dim dataItem As Byte
+            Dim flagBits As Byte
             Dim dataByte As Byte() = New Byte(15) {}
 
             For shw = 0 To 9
@@ -1467,10 +1467,10 @@ L0:
                 SerialPort1.Write(dataByte, 8, 8)
             Next
             'send config
-            dataItem = 0
-            If AmbientMode = True Then dataItem = dataItem Or 1
-            If TriggerMode = Trigger.NormallyClosed Then dataItem = dataItem Or 2
-            If LockMode = True Then dataItem = dataItem Or 4
+            flagBits = 0
+            If AmbientMode = True Then flagBits = flagBits Or 1
+            If TriggerMode = Trigger.NormallyClosed Then flagBits = flagBits Or 2
+            If LockMode = True Then flagBits = flagBits Or 4
             'reference lib_file vector
             Dim RefNum As Byte
             If AmbientMode = True Then
@@ -1480,7 +1480,7 @@ L0:
                 If Toc(1).ShowStart >= 65535 Then RefNum = 1 Else RefNum = 0
             End If
             dataByte(0) = ShowCount
-            dataByte(1) = dataItem
+            dataByte(1) = flagBits
             dataByte(2) = &H20
             dataByte(3) = RefNum
             SerialPort1.Write(dataByte, 0, 4)
@@ -1500,7 +1500,7 @@ L0:
             StateEngine.State = States.WriteShows
             Text = ""
             SerialPort1.Write("d")
-            Dim dataItem As Byte
+            Dim flagBits As Byte
             Dim dataByte As Byte() = New Byte(15) {}
 
             For shw = 0 To 9
@@ -1521,10 +1521,10 @@ L0:
                 SerialPort1.Write(dataByte, 8, 8)
             Next
             'send config
-            dataItem = 0
-            If AmbientMode = True Then dataItem = dataItem Or 1
-            If TriggerMode = Trigger.NormallyClosed Then dataItem = dataItem Or 2
-            If LockMode = True Then dataItem = dataItem Or 4
+            flagBits = 0
+            If AmbientMode = True Then flagBits = flagBits Or 1
+            If TriggerMode = Trigger.NormallyClosed Then flagBits = flagBits Or 2
+            If LockMode = True Then flagBits = flagBits Or 4
             'reference lib_file vector
             Dim RefNum As Byte
             If AmbientMode = True Then
@@ -1533,7 +1533,7 @@ L0:
                 If Toc(1).ShowStart >= 65535 Then RefNum = 1 Else RefNum = 0
             End If
             dataByte(0) = ShowCount
-            dataByte(1) = dataItem
+            dataByte(1) = flagBits
             dataByte(2) = &H20
             dataByte(3) = RefNum
             SerialPort1.Write(dataByte, 0, 4)
@@ -1749,7 +1749,7 @@ L0:
 
     Private Sub BtnQRcode_Click(sender As Object, e As EventArgs) Handles BtnQRcode.Click
         Dim imageBuffer() As Byte
-        Dim datasize As Single
+        Dim blocksSent As Single
 
         If StateEngine.State <> States.Standby Then Exit Sub
         If SerialPort1.IsOpen Then  '# open port
@@ -1776,8 +1776,8 @@ L0:
 
                 While (Not FeedMe)
                 End While
-                datasize += 1
-                If datasize <= ProgressBar1.Maximum Then ProgressBar1.Value = datasize
+                blocksSent += 1
+                If blocksSent <= ProgressBar1.Maximum Then ProgressBar1.Value = blocksSent
                 FeedMe = False
             Next
 
