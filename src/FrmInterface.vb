@@ -194,8 +194,8 @@ L0:
 
         ' Single-trigger models hide trigger B's value and caption.
         If CurrentController.TriggerCount = 1 Then
-            If LblTriggerAValue.InvokeRequired Then
-                LblTriggerAValue.Invoke(New MethodInvoker(Sub() LblTriggerBValue.Visible = False))
+            If LblTriggerBValue.InvokeRequired Then
+                LblTriggerBValue.Invoke(New MethodInvoker(Sub() LblTriggerBValue.Visible = False))
             Else
                 LblTriggerBValue.Visible = False
             End If
