@@ -776,7 +776,7 @@ L0:
     End Sub
 
     'Check file extesnios for mp3 or wav
-    Private Function ValidAudioFile(filename As String)
+    Private Function ValidAudioFile(filename As String) As Boolean
         ' The extension test ignores case.
         Dim testext As String = UCase(Path.GetExtension(filename))
         Select Case testext
@@ -977,7 +977,7 @@ SendAudio:
 
 #End Region
 
-    Public Function GetFileName(path As String)
+    Public Function GetFileName(path As String) As String
         Return System.IO.Path.GetFileNameWithoutExtension(path)
     End Function
 
@@ -999,7 +999,6 @@ SendAudio:
     End Sub
 
     Private Sub BtnSaveLibrary_Click(sender As Object, e As EventArgs) Handles BtnSaveLibrary.Click
-        Dim tmpFileSize As Long
         Dim curFileSize As Long
         ' The comparison depends on the order of States. Only states whose value is not above
         ' Standby pass.
@@ -1037,10 +1036,9 @@ SendAudio:
             ProgressBar1.Value = 0
             UpdateStatusLabel1("Copying Audio Clips to Library File")
             For i = 0 To AudioClipCount - 1
-                tmpFileSize = Library(i).FileLength
                 Dim AudioClip As Byte() = File.ReadAllBytes(Library(i).FileName)
                 AppendByteToDisk(tmpfilename, AudioClip)
-                curFileSize += tmpFileSize
+                curFileSize += Library(i).FileLength
                 ProgressBar1.Value = CInt(curFileSize / 2048)
                 ProgressBar1.Refresh()
             Next
@@ -1720,7 +1718,7 @@ L0:
                     bytepos = 0
 
                 Case ":"
-                    b(bytepos) = Convert.ToByte(HexFileData(i))
+                    b(bytepos) = HexFileData(i)
                 Case Else
                     hexchars &= Chr(HexFileData(i))
                     strpos += 1
